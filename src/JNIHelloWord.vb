@@ -106,9 +106,7 @@ Public Class JNIHelloWordJNINatives
     Public Shared Function Java_JNIHelloWord_PrintMessage__I(ByVal env As Integer, ByVal obj As Integer, ByVal p0 As Integer) As Integer
 	Try
 	    Dim tmp As JNIHelloWordJNINImpl = New JNIHelloWordJNINImpl(New JObject(obj))
-	    Dim res As Integer 
-	    res = tmp.PrintMessage(p0)
-	    Return res
+	    Return tmp.PrintMessage(p0)
 	    ' We cannot delete the tmp object, because it represents the Native Code itself !
 	Catch ex As Exception
 	    JNIEnvHelper.ThrowNew("Exception in Native Code")
@@ -120,11 +118,9 @@ Public Class JNIHelloWordJNINatives
     Public Shared Function Java_JNIHelloWord_PrintMessage__Ljava_lang_Object_2I(ByVal env As Integer, ByVal obj As Integer, ByVal p0 As Integer, ByVal p1 As Integer) As Integer
 	Try
 	    Dim tmp As JNIHelloWordJNINImpl = New JNIHelloWordJNINImpl(New JObject(obj))
-	    Dim res As JObject 
-	    res = tmp.PrintMessage(New JObject(p0), p1)
 	    ' Java gets back a fresh native reference as an Integer handle; if PrintMessage returns
 	    ' Nothing, this line throws and the Catch turns it into a Java exception.
-	    Return res.NewNativeRef()
+	    Return tmp.PrintMessage(New JObject(p0), p1).NewNativeRef()
 	    ' We cannot delete the tmp object, because it represents the Native Code itself !
 	Catch ex As Exception
 	    JNIEnvHelper.ThrowNew("Exception in Native Code")
@@ -134,9 +130,7 @@ Public Class JNIHelloWordJNINatives
     Public Shared Function Java_JNIHelloWord_PrintMessage__Ljava_lang_Object_2J(ByVal env As Integer, ByVal obj As Integer, ByVal p0 As Integer, ByVal p1 As Long) As Integer
 	Try
 	    Dim tmp As JNIHelloWordJNINImpl = New JNIHelloWordJNINImpl(New JObject(obj))
-	    Dim res As JObject 
-	    res = tmp.PrintMessage(New JObject(p0), p1)
-	    Return res.NewNativeRef()
+	    Return tmp.PrintMessage(New JObject(p0), p1).NewNativeRef()
 	    ' We cannot delete the tmp object, because it represents the Native Code itself !
 	Catch ex As Exception
 	    JNIEnvHelper.ThrowNew("Exception in Native Code")
@@ -148,9 +142,7 @@ Public Class JNIHelloWordJNINatives
     ''' </summary>
     Public Shared Function Java_JNIHelloWord_PrintMessageStatic__(ByVal env As Integer, ByVal clazz As Integer) As Integer
 	Try
-	    Dim res As JObject 
-	    res = JNIHelloWordJNINImpl.PrintMessageStatic()
-	    Return res.NewNativeRef()
+	    Return JNIHelloWordJNINImpl.PrintMessageStatic().NewNativeRef()
 	Catch ex As Exception
 	    JNIEnvHelper.ThrowNew("Exception in Native Code")
 	    Return Nothing
@@ -165,11 +157,9 @@ Public Class JNIHelloWordJNINatives
     End Sub
     Public Shared Function Java_JNIHelloWord_PrintMessageStatic__Ljava_lang_String_2(ByVal env As Integer, ByVal clazz As Integer, ByVal p0 As Integer) As Integer
 	Try
-	    Dim res As Integer 
 	    ' The raw Java String handle is wrapped twice so that PrintMessageStatic can convert it to
 	    ' a .NET String.
-	    res = JNIHelloWordJNINImpl.PrintMessageStatic(New JString(New JObject(p0)))
-	    Return res
+	    Return JNIHelloWordJNINImpl.PrintMessageStatic(New JString(New JObject(p0)))
 	Catch ex As Exception
 	    JNIEnvHelper.ThrowNew("Exception in Native Code")
 	    Return Nothing
