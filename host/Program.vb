@@ -32,7 +32,7 @@ Module Program
     End Function
 
     ' Stores the env of the native call in progress and turns a reference into a handle.
-    Function H(ByVal env As IntPtr, ByVal ref As IntPtr) As Integer
+    Function HandleOf(ByVal env As IntPtr, ByVal ref As IntPtr) As Integer
         JNIEnvHelper.Env = env
         Return ToHandle(ref)
     End Function
@@ -47,13 +47,13 @@ Module Program
         Dim cls = ToRef(JNIHelloWordJNINImpl.clazz.Handle)
         If cls <> IntPtr.Zero Then
             Dim natives = {
-                Bind("PrintMessage", "()V", New VoidNative(Sub(e, o) Java_JNIHelloWord_PrintMessage__(0, H(e, o)))),
-                Bind("PrintMessage", "(I)I", New IntNative(Function(e, o, p0) Java_JNIHelloWord_PrintMessage__I(0, H(e, o), p0))),
-                Bind("PrintMessage", "(Ljava/lang/Object;I)Ljava/lang/Object;", New ObjectIntNative(Function(e, o, p0, p1) ToRef(Java_JNIHelloWord_PrintMessage__Ljava_lang_Object_2I(0, H(e, o), H(e, p0), p1)))),
-                Bind("PrintMessage", "(Ljava/lang/Object;J)Ljava/lang/Object;", New ObjectLongNative(Function(e, o, p0, p1) ToRef(Java_JNIHelloWord_PrintMessage__Ljava_lang_Object_2J(0, H(e, o), H(e, p0), p1)))),
-                Bind("PrintMessageStatic", "()Ljava/lang/Object;", New ObjectNative(Function(e, c) ToRef(Java_JNIHelloWord_PrintMessageStatic__(0, H(e, c))))),
-                Bind("PrintMessageStatic", "(I)V", New IntVoidNative(Sub(e, c, p0) Java_JNIHelloWord_PrintMessageStatic__I(0, H(e, c), p0))),
-                Bind("PrintMessageStatic", "(Ljava/lang/String;)I", New StringIntNative(Function(e, c, p0) Java_JNIHelloWord_PrintMessageStatic__Ljava_lang_String_2(0, H(e, c), H(e, p0))))}
+                Bind("PrintMessage", "()V", New VoidNative(Sub(e, o) Java_JNIHelloWord_PrintMessage__(0, HandleOf(e, o)))),
+                Bind("PrintMessage", "(I)I", New IntNative(Function(e, o, p0) Java_JNIHelloWord_PrintMessage__I(0, HandleOf(e, o), p0))),
+                Bind("PrintMessage", "(Ljava/lang/Object;I)Ljava/lang/Object;", New ObjectIntNative(Function(e, o, p0, p1) ToRef(Java_JNIHelloWord_PrintMessage__Ljava_lang_Object_2I(0, HandleOf(e, o), HandleOf(e, p0), p1)))),
+                Bind("PrintMessage", "(Ljava/lang/Object;J)Ljava/lang/Object;", New ObjectLongNative(Function(e, o, p0, p1) ToRef(Java_JNIHelloWord_PrintMessage__Ljava_lang_Object_2J(0, HandleOf(e, o), HandleOf(e, p0), p1)))),
+                Bind("PrintMessageStatic", "()Ljava/lang/Object;", New ObjectNative(Function(e, c) ToRef(Java_JNIHelloWord_PrintMessageStatic__(0, HandleOf(e, c))))),
+                Bind("PrintMessageStatic", "(I)V", New IntVoidNative(Sub(e, c, p0) Java_JNIHelloWord_PrintMessageStatic__I(0, HandleOf(e, c), p0))),
+                Bind("PrintMessageStatic", "(Ljava/lang/String;)I", New StringIntNative(Function(e, c, p0) Java_JNIHelloWord_PrintMessageStatic__Ljava_lang_String_2(0, HandleOf(e, c), HandleOf(e, p0))))}
             Fn(Of RegisterFn)(215)(env, cls, natives, natives.Length)
             Dim array = Fn(Of ArrayFn)(172)(env, args.Length, ToRef(FindClass("java/lang/String").Handle), IntPtr.Zero)
             For i = 0 To args.Length - 1
