@@ -1,4 +1,4 @@
-' One test a job: each runs the built host, which runs JNIHelloWord.main in a Java VM, and reads what it prints.
+' Each test runs the built host, which runs JNIHelloWord.main in a Java VM, and reads what it prints.
 Imports Xunit
 
 Public Class JNIHelloWordTests
@@ -8,7 +8,7 @@ Public Class JNIHelloWordTests
         End Using
     End Function
 
-    ' A row a native, in the order of JNIHelloWord.main.
+    ' One row per native, in the order of JNIHelloWord.main.
     <Theory>
     <InlineData("1 a", "VB-PrintMessage")>
     <InlineData("42 a", "PrintMessage(42) = 42")>
@@ -17,7 +17,7 @@ Public Class JNIHelloWordTests
     <InlineData("1 a", "PrintMessageStatic() = VB-PrintMessageStatic")>
     <InlineData("1 a", "VB-PrintMessageStatic(int)")>
     <InlineData("1 tea", "tea", "PrintMessageStatic(tea) = 110")>
-    Public Sub NativePrintsWhatItsJobSays(ByVal args As String, ByVal ParamArray lines As String())
+    Public Sub NativePrintsExpectedLines(ByVal args As String, ByVal ParamArray lines As String())
         Dim output = Run(args)
         For Each line In lines
             Assert.Contains(line, output)
